@@ -25,7 +25,7 @@ Public Class editproject
 
     End Sub
     Protected WithEvents valDueDate As System.Web.UI.WebControls.RegularExpressionValidator
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Shadows Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents Description As System.Web.UI.WebControls.TextBox
     Protected WithEvents frmEditProject As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button
@@ -133,6 +133,6 @@ Public Class editproject
     End Sub
 
     Sub ShowProjectTasks()
-
+        Response.Write(UtilObj.ApplyXSL(ProjObj.GetProjectTasks(Row_ID), Server.MapPath("Style/TaskList.xsl")))
     End Sub
 End Class

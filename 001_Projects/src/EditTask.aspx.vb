@@ -32,7 +32,7 @@ Public Class edittask
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button
     Protected WithEvents DueDate As System.Web.UI.WebControls.TextBox
     Protected WithEvents PercentComplete As System.Web.UI.WebControls.TextBox
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Shadows Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents frmEditTask As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents Description As System.Web.UI.WebControls.TextBox
     Protected WithEvents val2PercentComplete As System.Web.UI.WebControls.RequiredFieldValidator

@@ -8,7 +8,7 @@ Public Class newproject
 
 #Region "  Web Form Designer Generated Code  "
 
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Shadows Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents Description As System.Web.UI.WebControls.TextBox
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button
     Protected WithEvents DueDate As System.Web.UI.WebControls.TextBox

@@ -11,7 +11,7 @@ Public Class newtask
 
     Protected WithEvents frmNewTask As System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents Button1 As System.Web.UI.WebControls.Button
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Shadows Title As System.Web.UI.WebControls.TextBox
     Protected WithEvents val2PercentComplete As System.Web.UI.WebControls.RequiredFieldValidator
     Protected WithEvents DueDate As System.Web.UI.WebControls.TextBox
     Protected WithEvents Description As System.Web.UI.WebControls.TextBox
