@@ -119,4 +119,14 @@ Public Class ProjectsTests
 		employee.Open("projectslist.aspx")
 		Assert.True(employee.Page.IndexOf(later) < employee.Page.IndexOf(sooner))
 	End Sub
+
+	<Fact>
+	Public Sub FailingListQueryIsLoggedAndThePageStillShows()
+		Dim employee As New Browser()
+		employee.SignUp()
+		employee.SaveOptions("ProjectsSortOn=tblMissing.Title")
+		employee.Open("projectslist.aspx")
+		Assert.Contains("<b>Filter:</b>", employee.Page)
+		Assert.DoesNotContain("<tr bgcolor=""#ffffff"">", employee.Page)
+	End Sub
 End Class
