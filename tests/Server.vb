@@ -31,6 +31,7 @@ Public Class Server
 				Threading.Thread.Sleep(500)
 			Next
 		End Using
+		Dispose()
 		Throw New TimeoutException("The program did not answer on " & Base.ToString())
 	End Sub
 
