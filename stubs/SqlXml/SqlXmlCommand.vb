@@ -74,14 +74,21 @@ Public Class SqlXmlCommand
 		Using connection As New SqliteConnection(ConnectionString)
 			connection.Open()
 			For Each element As XmlElement In elements
-				Select Case element.LocalName
-					Case "header"
-						element.ParentNode.RemoveChild(element)
-					Case "query"
-						Replace(element, RunQuery(element.InnerText, connection, values))
-					Case "sync"
-						Replace(element, RunSync(element, connection))
-				End Select
+				If element.LocalName = "header" Then
+					element.ParentNode.RemoveChild(element)
+				ElseIf element.LocalName = "query" OrElse element.LocalName = "sync" Then
+					' The query's rows, or its error, take the place of the sql:query or updg:sync element.
+					Dim results As XmlDocumentFragment = template.CreateDocumentFragment()
+					Try
+						If element.LocalName = "query" Then RunQuery(element.InnerText, connection, values, results) Else RunSync(element, connection)
+					Catch ex As SqliteException
+						results.RemoveAll()
+						results.AppendChild(template.CreateProcessingInstruction("MSSQLError", _
+							"HResult=""0x80004005"" Source=""Microsoft.Data.SqlXml"" Description=""" & _
+							ex.Message.Replace("""", "'").Replace("?>", "? >") & """"))
+					End Try
+					element.ParentNode.ReplaceChild(results, element)
+				End If
 			Next
 		End Using
 
@@ -100,66 +107,40 @@ Public Class SqlXmlCommand
 		Return System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path)
 	End Function
 
-	' Puts the query's rows, or its error, in the place of the sql:query or updg:sync element.
-	Private Shared Sub Replace(ByVal element As XmlElement, ByVal results As Object)
-		Dim fragment As XmlDocumentFragment = element.OwnerDocument.CreateDocumentFragment()
-		If TypeOf results Is String Then
-			fragment.AppendChild(element.OwnerDocument.CreateProcessingInstruction("MSSQLError", _
-				"HResult=""0x80004005"" Source=""Microsoft.Data.SqlXml"" Description=""" & _
-				CStr(results).Replace("""", "'").Replace("?>", "? >") & """"))
-		Else
-			For Each row As Dictionary(Of String, String) In CType(results, List(Of Dictionary(Of String, String)))
-				Dim rowElement As XmlElement = element.OwnerDocument.CreateElement(row(""))
-				For Each column As KeyValuePair(Of String, String) In row
-					If column.Key <> "" Then rowElement.SetAttribute(XmlConvert.EncodeLocalName(column.Key), column.Value)
-				Next
-				fragment.AppendChild(rowElement)
-			Next
-		End If
-		element.ParentNode.ReplaceChild(fragment, element)
-	End Sub
-
-	' Returns the rows of a FOR XML query, each with its element name under the key "", or the
-	' error message of a query that fails.
-	Private Shared Function RunQuery(ByVal sql As String, ByVal connection As SqliteConnection, _
-			ByVal values As Dictionary(Of String, Object)) As Object
-		Dim rows As New List(Of Dictionary(Of String, String))
+	' Appends one element a row of a FOR XML query to results: "row" for RAW, the table's name for AUTO.
+	Private Shared Sub RunQuery(ByVal sql As String, ByVal connection As SqliteConnection, _
+			ByVal values As Dictionary(Of String, Object), ByVal results As XmlDocumentFragment)
 		Dim forXml As Match = Regex.Match(sql, "\s+FOR\s+XML\s+(RAW|AUTO)\b[^;]*;?\s*$", RegexOptions.IgnoreCase)
 		If forXml.Success Then sql = sql.Substring(0, forXml.Index)
-		Try
-			Using command As New SqliteCommand(sql, connection)
-				For Each value As KeyValuePair(Of String, Object) In values
-					If Regex.IsMatch(sql, Regex.Escape(value.Key) & "\b") Then command.Parameters.AddWithValue(value.Key, value.Value)
-				Next
-				Using reader As SqliteDataReader = command.ExecuteReader()
-					Do
-						If forXml.Success AndAlso reader.FieldCount > 0 Then
-							Dim name As String = "row"
-							If forXml.Groups(1).Value.ToUpperInvariant() = "AUTO" Then
-								name = CStr(reader.GetSchemaTable().Rows(0)("BaseTableName"))
-							End If
-							While reader.Read()
-								Dim row As New Dictionary(Of String, String)
-								row("") = name
-								For i As Integer = 0 To reader.FieldCount - 1
-									If Not reader.IsDBNull(i) Then row(reader.GetName(i)) = Convert.ToString(reader.GetValue(i), CultureInfo.InvariantCulture)
-								Next
-								rows.Add(row)
-							End While
+		Using command As New SqliteCommand(sql, connection)
+			For Each value As KeyValuePair(Of String, Object) In values
+				If Regex.IsMatch(sql, Regex.Escape(value.Key) & "\b") Then command.Parameters.AddWithValue(value.Key, value.Value)
+			Next
+			Using reader As SqliteDataReader = command.ExecuteReader()
+				Do
+					If forXml.Success AndAlso reader.FieldCount > 0 Then
+						Dim name As String = "row"
+						If forXml.Groups(1).Value.ToUpperInvariant() = "AUTO" Then
+							name = CStr(reader.GetSchemaTable().Rows(0)("BaseTableName"))
 						End If
-					Loop While reader.NextResult()
-				End Using
+						While reader.Read()
+							Dim row As XmlElement = results.OwnerDocument.CreateElement(name)
+							For i As Integer = 0 To reader.FieldCount - 1
+								If Not reader.IsDBNull(i) Then row.SetAttribute(XmlConvert.EncodeLocalName(reader.GetName(i)), _
+									Convert.ToString(reader.GetValue(i), CultureInfo.InvariantCulture))
+							Next
+							results.AppendChild(row)
+						End While
+					End If
+				Loop While reader.NextResult()
 			End Using
-		Catch ex As SqliteException
-			Return ex.Message
-		End Try
-		Return rows
-	End Function
+		End Using
+	End Sub
 
 	' Runs one updategram sync block in a transaction: before and after at the same position update
 	' that row, after alone inserts, before alone deletes. Each element names its table and each
 	' attribute a column; the values are bound as parameters.
-	Private Shared Function RunSync(ByVal sync As XmlElement, ByVal connection As SqliteConnection) As Object
+	Private Shared Sub RunSync(ByVal sync As XmlElement, ByVal connection As SqliteConnection)
 		Dim befores As New List(Of XmlElement)
 		Dim afters As New List(Of XmlElement)
 		For Each block As XmlNode In sync.ChildNodes
@@ -173,33 +154,28 @@ Public Class SqlXmlCommand
 		Next
 
 		Using transaction As SqliteTransaction = connection.BeginTransaction()
-			Try
-				For i As Integer = 0 To Math.Max(befores.Count, afters.Count) - 1
-					Dim before As XmlElement = If(i < befores.Count, befores(i), Nothing)
-					Dim after As XmlElement = If(i < afters.Count, afters(i), Nothing)
-					Using command As New SqliteCommand(connection)
-						command.Transaction = transaction
-						If before Is Nothing Then
-							Dim pairs As String() = Bind(command, after)
-							command.CommandText = "INSERT INTO " & Quote(after.LocalName) & " (" & _
-								String.Join(", ", Array.ConvertAll(pairs, Function(p) p.Substring(0, p.LastIndexOf(" = ")))) & ") VALUES (" & _
-								String.Join(", ", Array.ConvertAll(pairs, Function(p) p.Substring(p.LastIndexOf(" = ") + 3))) & ")"
-						ElseIf after Is Nothing Then
-							command.CommandText = "DELETE FROM " & Quote(before.LocalName) & " WHERE " & String.Join(" AND ", Bind(command, before))
-						Else
-							command.CommandText = "UPDATE " & Quote(before.LocalName) & " SET " & String.Join(", ", Bind(command, after)) & _
-								" WHERE " & String.Join(" AND ", Bind(command, before))
-						End If
-						command.ExecuteNonQuery()
-					End Using
-				Next
-				transaction.Commit()
-			Catch ex As SqliteException
-				Return ex.Message
-			End Try
+			For i As Integer = 0 To Math.Max(befores.Count, afters.Count) - 1
+				Dim before As XmlElement = If(i < befores.Count, befores(i), Nothing)
+				Dim after As XmlElement = If(i < afters.Count, afters(i), Nothing)
+				Using command As New SqliteCommand(connection)
+					command.Transaction = transaction
+					If before Is Nothing Then
+						Dim pairs As String() = Bind(command, after)
+						command.CommandText = "INSERT INTO " & Quote(after.LocalName) & " (" & _
+							String.Join(", ", Array.ConvertAll(pairs, Function(p) p.Substring(0, p.LastIndexOf(" = ")))) & ") VALUES (" & _
+							String.Join(", ", Array.ConvertAll(pairs, Function(p) p.Substring(p.LastIndexOf(" = ") + 3))) & ")"
+					ElseIf after Is Nothing Then
+						command.CommandText = "DELETE FROM " & Quote(before.LocalName) & " WHERE " & String.Join(" AND ", Bind(command, before))
+					Else
+						command.CommandText = "UPDATE " & Quote(before.LocalName) & " SET " & String.Join(", ", Bind(command, after)) & _
+							" WHERE " & String.Join(" AND ", Bind(command, before))
+					End If
+					command.ExecuteNonQuery()
+				End Using
+			Next
+			transaction.Commit()
 		End Using
-		Return New List(Of Dictionary(Of String, String))
-	End Function
+	End Sub
 
 	' Binds each attribute of the row as a parameter and returns "column = @pN" for each.
 	Private Shared Function Bind(ByVal command As SqliteCommand, ByVal row As XmlElement) As String()
