@@ -17,13 +17,13 @@ Public Class DBAcess
 
 	Public Sub New()
 		Try
-			' Missing or bad configuration is logged here rather than thrown, and the object is
-			' still created.
+			' Missing or bad configuration is logged here, then thrown, so the caller sees the cause.
 			SQLDBConnStr = ConfigurationSettings.AppSettings("DBConnStr")
 			TemplatesDir = ConfigurationSettings.AppSettings("SQLXMLTemplatesDir")
 			SqlXmlCmdObj = New SqlXmlCommand(SQLDBConnStr)
 		Catch ex As Exception
 			ErrorHandler.Log(ex.ToString)
+			Throw
 		End Try
 	End Sub
 
@@ -68,6 +68,8 @@ Public Class DBAcess
 		Dim ParamEnumerator As IDictionaryEnumerator = Params.GetEnumerator
 		Dim objSqlParam As SqlXmlParameter
 
+		' The command is reused, so the parameters of an earlier call are dropped first.
+		SqlXmlCmdObj.ClearParameters()
 		While ParamEnumerator.MoveNext()
 			objSqlParam = SqlXmlCmdObj.CreateParameter()
 			' Each Hashtable key becomes the parameter name, e.g. "@Row_ID", and must match the
@@ -81,8 +83,10 @@ Public Class DBAcess
 		Try
 			Dim QueryStream As Stream = SqlXmlCmdObj.ExecuteStream
 
-			Dim ReaderObj As New StreamReader(QueryStream)
-			Dim retXML As String = ReaderObj.ReadToEnd()
+			Dim retXML As String
+			Using ReaderObj As New StreamReader(QueryStream)
+				retXML = ReaderObj.ReadToEnd()
+			End Using
 
 			'Log any SQL system errors or warnings. We have to wrap this 
 			'in a try/catch, since there's no guarantee that we'll have

@@ -19,6 +19,7 @@ Public Class ErrorHandler
 
 		' Every message is written as an Error entry in the Application log.
 		elog.WriteEntry(logMessage, EventLogEntryType.Error)
+		elog.Dispose()
 	End Sub
 
 End Class

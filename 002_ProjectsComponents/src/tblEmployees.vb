@@ -64,10 +64,10 @@ Public Class tblEmployees
 	End Function
 
 	Public Function InsertEmpPref(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("InsertEmpPref.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("InsertEmpPref.xml", DataValues)
 	End Function
 
 	Public Function UpdateEmpPref(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("UpdateEmpPref.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("UpdateEmpPref.xml", DataValues)
 	End Function
 End Class

@@ -21,10 +21,10 @@ Public Class tblProjects
 	End Function
 
 	Public Function InsertProject(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("InsertProject.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("InsertProject.xml", DataValues)
 	End Function
 
 	Public Function UpdateProject(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("UpdateProject.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("UpdateProject.xml", DataValues)
 	End Function
 End Class

@@ -17,10 +17,10 @@ Public Class tblTasks
 	End Function
 
 	Public Function InsertTask(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("InsertTask.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("InsertTask.xml", DataValues)
 	End Function
 
 	Public Function UpdateTask(ByVal DataValues As Hashtable) As String
-		DBAccObj.ExecuteTemplateFile("UpdateTask.xml", DataValues)
+		Return DBAccObj.ExecuteTemplateFile("UpdateTask.xml", DataValues)
 	End Function
 End Class

@@ -48,6 +48,10 @@ Public Class SqlXmlCommand
 		Parameters.Add(CreateParameter)
 	End Function
 
+	Public Sub ClearParameters()
+		Parameters.Clear()
+	End Sub
+
 	Public Function ExecuteStream() As Stream
 		Dim template As New XmlDocument()
 		If CommandType = SqlXmlCommandType.TemplateFile Then
