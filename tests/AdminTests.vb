@@ -29,6 +29,12 @@ Public Class AdminTests
 	<Fact>
 	Public Sub AddedRowsAreListed()
 		Dim admin As New Browser()
+		' Without an ID the page lists employees, and adds to them.
+		Dim emailAlias As String = Browser.NewName("emp")
+		admin.Open("WebFormAdmin.aspx")
+		admin.Submit("__EVENTTARGET=linkbtnAddNew")
+		admin.Submit("txtFirstName=Test", "txtLastName=User", "txtEmailAlias=" & emailAlias, "txtDeptCode=1", "btnAddSubmit= Add ")
+		Assert.Contains("<td>" & emailAlias & "</td>", admin.Page)
 		For table As Integer = 2 To 4
 			Dim name As String = Browser.NewName("Row ")
 			admin.Open("WebFormAdmin.aspx?ID=" & table)

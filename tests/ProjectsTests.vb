@@ -19,6 +19,23 @@ Public Class ProjectsTests
 	End Sub
 
 	<Fact>
+	Public Sub NewProjectIsAddedOnlyBySaveWithValidFields()
+		Dim employee As New Browser()
+		employee.SignUp()
+		Dim title As String = Browser.NewName("Project ")
+		' A click on a day of the calendar posts the form back without the Save button.
+		employee.Open("newproject.aspx")
+		employee.Submit("Title=" & title, "StartDate=12/3/2026", "DueDate=1/15/2027", "PercentComplete=10", _
+			"__EVENTTARGET=Calendar1", "__EVENTARGUMENT=9840")
+		Assert.EndsWith("/newproject.aspx", employee.Url.AbsolutePath)
+		Assert.Contains("value=""12/3/2026""", employee.Page)
+		employee.AddItem("newproject.aspx", title, "PercentComplete=ten")
+		Assert.EndsWith("/newproject.aspx", employee.Url.AbsolutePath)
+		employee.Open("projectslist.aspx")
+		Assert.DoesNotContain(title, employee.Page)
+	End Sub
+
+	<Fact>
 	Public Sub EditProjectIsFilledSavedAndCancelledHidesIt()
 		Dim employee As New Browser()
 		employee.SignUp()

@@ -23,6 +23,17 @@ Public Class TasksTests
 	End Sub
 
 	<Fact>
+	Public Sub NewTaskWithInvalidPercentIsNotAdded()
+		Dim employee As New Browser()
+		employee.SignUp()
+		Dim task As String = Browser.NewName("Task ")
+		employee.AddItem("newtask.aspx", task, "PercentComplete=ten")
+		Assert.EndsWith("/newtask.aspx", employee.Url.AbsolutePath)
+		employee.Open("taskslist.aspx")
+		Assert.DoesNotContain(task, employee.Page)
+	End Sub
+
+	<Fact>
 	Public Sub EditTaskIsFilledAndMovesToAnotherProject()
 		Dim employee As New Browser()
 		employee.SignUp()

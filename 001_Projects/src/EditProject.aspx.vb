@@ -59,20 +59,27 @@ Public Class editproject
         Row_ID = Request.QueryString("Row_ID").ToString()
 
         If (IsPostBack) Then
-            '...Update the project details from the form
-            UpdateProject()
-            '...Go back to the projectslist.aspx page
-            Response.Redirect("projectslist.aspx")
+            ' The validators are checked here too, as the browser may not have run them.
+            Validate()
+            If IsValid Then
+                '...Update the project details from the form
+                UpdateProject()
+                '...Go back to the projectslist.aspx page
+                Response.Redirect("projectslist.aspx")
+            End If
         End If
 
         'Get the project's details
         ProjDetails = ProjObj.GetProjectDetails(Row_ID)
 
-        Title.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@Title")
-        Description.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@Description")
-        StartDate.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@StartDate1")
-        DueDate.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@DueDate1")
-        PercentComplete.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@PercentComplete")
+        ' A postback that failed validation keeps the text that was typed.
+        If Not IsPostBack Then
+            Title.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@Title")
+            Description.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@Description")
+            StartDate.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@StartDate1")
+            DueDate.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@DueDate1")
+            PercentComplete.Text = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@PercentComplete")
+        End If
 
         CreatedBy = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@CreatedBy")
         Owner = UtilObj.EvalXPathExpr(ProjDetails, "/ROOT/tblProjects/@Owner")

@@ -62,20 +62,27 @@ Public Class edittask
         Row_ID = Request.QueryString("Row_ID").ToString()
 
         If (IsPostBack) Then
-            '...Update the task details from the form
-            UpdateTask()
-            '...Go back to the taskslist.aspx page
-            Response.Redirect("taskslist.aspx")
+            ' The validators are checked here too, as the browser may not have run them.
+            Validate()
+            If IsValid Then
+                '...Update the task details from the form
+                UpdateTask()
+                '...Go back to the taskslist.aspx page
+                Response.Redirect("taskslist.aspx")
+            End If
         End If
 
         'Get the task's details
         TaskDetails = TaskObj.GetTaskDetails(Row_ID)
 
-        Title.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@Title")
-        Description.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@Description")
-        StartDate.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@StartDate1")
-        DueDate.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@DueDate1")
-        PercentComplete.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@PercentComplete")
+        ' A postback that failed validation keeps the text that was typed.
+        If Not IsPostBack Then
+            Title.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@Title")
+            Description.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@Description")
+            StartDate.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@StartDate1")
+            DueDate.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@DueDate1")
+            PercentComplete.Text = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@PercentComplete")
+        End If
 
         CreatedBy = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@CreatedBy")
         Owner = UtilObj.EvalXPathExpr(TaskDetails, "/ROOT/tblTasks/@Owner")

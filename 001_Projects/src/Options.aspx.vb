@@ -63,7 +63,11 @@ Public Class Options
         Dim sShowCancelledTasks As String
         Dim sShowCancelledProjs As String
 
-        sEmpID = Request.Cookies("ProjTrack_EmpID").Value
+        Try
+            sEmpID = Request.Cookies("ProjTrack_EmpID").Value
+        Catch
+            Response.Redirect("firstvisit.aspx")
+        End Try
 
         Dim myTblEmployees As New tblEmployees
         Dim Utill As New Utility

@@ -90,10 +90,10 @@ Public Class ProjectsList
             End With
         Else
             'First time - no stored filter found
-            FilterPriority = FilterPriorityCond = " "
-            FilterStatus = FilterStatusCond = " "
-            FilterDepartment = FilterDepartmentCond = " "
-            FilterOwner = FilterOwnerCond = " "
+            FilterPriority = " " : FilterPriorityCond = " "
+            FilterStatus = " " : FilterStatusCond = " "
+            FilterDepartment = " " : FilterDepartmentCond = " "
+            FilterOwner = " " : FilterOwnerCond = " "
             Return
         End If
 

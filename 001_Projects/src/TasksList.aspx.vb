@@ -150,11 +150,11 @@ Public Class TasksList
             End If
         Else
             'First time - no stored filter found
-            FilterProject = FilterProjectCond = " "
-            FilterPriority = FilterPriorityCond = " "
-            FilterStatus = FilterStatusCond = " "
-            FilterDepartment = FilterDepartmentCond = " "
-            FilterOwner = FilterOwnerCond = " "
+            FilterProject = " " : FilterProjectCond = " "
+            FilterPriority = " " : FilterPriorityCond = " "
+            FilterStatus = " " : FilterStatusCond = " "
+            FilterDepartment = " " : FilterDepartmentCond = " "
+            FilterOwner = " " : FilterOwnerCond = " "
         End If
     End Sub
 

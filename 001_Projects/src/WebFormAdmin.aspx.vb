@@ -41,10 +41,10 @@ Public Class admin
     ' to determine which database table to work with
     Try
 
-      ' A missing ID gives 0, which has no case below and lists employees. A non-numeric or
-      ' too-large ID throws and is caught as 1. Example: ?ID=3 gives status codes, ?ID=abc gives
-      ' employees.
+      ' A missing or unknown ID is taken as 1, and a non-numeric or too-large ID throws and is
+      ' caught as 1. Example: ?ID=3 gives status codes, ?ID=abc gives employees.
       ParamQueryString = Convert.ToInt32(Request.QueryString("ID"))
+      If ParamQueryString < 1 Or ParamQueryString > 4 Then ParamQueryString = 1
 
     Catch
 
@@ -193,8 +193,7 @@ Public Class admin
 #Region " Delete a record from a table "
 
   ''' <summary>
-  ''' Only IDs 1 to 4 delete anything. For other IDs the grid lists employees and no row is
-  ''' removed.
+  ''' Page_Load takes any other ID as 1, so a row is removed from the table that the grid lists.
   ''' </summary>
   Private Sub TableListGrid_DeleteCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles TableListGrid.DeleteCommand
     ' Identifies a record to be deleted from a table
@@ -564,7 +563,7 @@ Public Class admin
   End Sub
 
   ''' <summary>
-  ''' Only IDs 1 to 4 insert anything. The grid is bound again afterwards so the new row appears.
+  ''' Inserts into the listed table. The grid is bound again afterwards so the new row appears.
   ''' </summary>
   Private Sub btnAddSubmit_Command(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs) Handles btnAddSubmit.Command
     ' Insert new records to tables

@@ -18,6 +18,7 @@
 		<tr><td>Due date</td><td><asp:TextBox id="DueDate" runat="server" />
 			<asp:RequiredFieldValidator id="val2DueDate" runat="server" ControlToValidate="DueDate" ErrorMessage="Enter a due date." />
 			<asp:RegularExpressionValidator id="valDueDate" runat="server" ControlToValidate="DueDate" ValidationExpression="\d{1,2}/\d{1,2}/\d{4}" ErrorMessage="Use m/d/yyyy." /></td></tr>
+		<tr><td></td><td><asp:Calendar id="Calendar1" runat="server" /></td></tr>
 		<tr><td>% Complete</td><td><asp:TextBox id="PercentComplete" runat="server" Columns="4" />
 			<asp:RequiredFieldValidator id="val2PercentComplete" runat="server" ControlToValidate="PercentComplete" ErrorMessage="Enter the percent complete." />
 			<asp:RegularExpressionValidator id="valPercentComplete" runat="server" ControlToValidate="PercentComplete" ValidationExpression="\d+" ErrorMessage="Use a whole number." /></td></tr>

@@ -52,8 +52,15 @@ Public Class newproject
         End Try
 
         If IsPostBack Then
-            AddNewProject()
-            Response.Redirect("projectslist.aspx")
+            ' Only the Save button adds the project (a calendar click posts back too), and only
+            ' when the validators pass, which the browser may not have run.
+            If Request.Form(Button1.UniqueID) <> "" Then
+                Validate()
+                If IsValid Then
+                    AddNewProject()
+                    Response.Redirect("projectslist.aspx")
+                End If
+            End If
         Else
             'Populate Start/End date controls, with current date values
             StartDate.Text = DateTime.Today.Month & "/" & DateTime.Today.Day & "/" & DateTime.Today.Year

@@ -52,8 +52,12 @@ Public Class newtask
         End Try
 
         If IsPostBack Then
-            AddNewTask()
-            Response.Redirect("taskslist.aspx")
+            ' The validators are checked here too, as the browser may not have run them.
+            Validate()
+            If IsValid Then
+                AddNewTask()
+                Response.Redirect("taskslist.aspx")
+            End If
         Else
             'Populate Start/End date controls, with current date values
             StartDate.Text = DateTime.Today.Month & "/" & DateTime.Today.Day & "/" & DateTime.Today.Year
