@@ -31,7 +31,7 @@ Public Class admin
   ''' <summary>
   ''' Page_Load runs before the grid and button events of a postback, so it hides the editing
   ''' controls and binds the list first; the handlers then show only the controls they need and
-  ''' rebind after changing data.
+  ''' rebind after changing data. A submit leaves the form to its handler, to be validated.
   ''' </summary>
   Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ' Put user code to initialize the page here
@@ -52,8 +52,9 @@ Public Class admin
 
     End Try
 
-    ' Hide the editing controls
-    HideEditingControls()
+    ' Hide the editing controls, unless a submit posted them: hidden validators pass, so the
+    ' form stays as it was until the submit's handler has checked it.
+    If Request.Form(btnAddSubmit.UniqueID) = "" And Request.Form(btnUpdateSubmit.UniqueID) = "" Then HideEditingControls()
 
     ' The grid is bound on every request, including postbacks.
     ListTableRecords()
@@ -567,6 +568,9 @@ Public Class admin
   ''' </summary>
   Private Sub btnAddSubmit_Command(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs) Handles btnAddSubmit.Command
     ' Insert new records to tables
+    ' A form that fails its validators stays on the page with their messages.
+    If Not IsValid Then Return
+    HideEditingControls()
 
     Select Case ParamQueryString
 
@@ -597,6 +601,8 @@ Public Class admin
   ''' </summary>
   Private Sub btnUpdateSubmit_Command(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.CommandEventArgs) Handles btnUpdateSubmit.Command
     ' Update records
+    If Not IsValid Then Return
+    HideEditingControls()
     Select Case ParamQueryString
 
       Case 1
