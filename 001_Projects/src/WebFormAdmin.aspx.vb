@@ -78,7 +78,6 @@ Public Class admin
     btnUpdateSubmit.Visible = False
     lblForSingleFieldTable.Visible = False
     txtForSingleFieldTable.Visible = False
-    txtForSingleFieldTable.Visible = False
     ValForSingleFieldTable.Visible = False
     ValDeptCode.Visible = False
     ValEmail.Visible = False
@@ -386,7 +385,7 @@ Public Class admin
   ''' The department, status and priority editors share one text box and validator; only the
   ''' label, length and tooltip differ.
   ''' </summary>
-  Private Function AllowDeptAddEdit()
+  Private Sub AllowDeptAddEdit()
     ' Allows editing/adding Departments
 
     ValForSingleFieldTable.Visible = True
@@ -399,9 +398,9 @@ Public Class admin
     txtForSingleFieldTable.MaxLength = 100
     txtForSingleFieldTable.ToolTip = "Enter Department Name Here"
 
-  End Function
+  End Sub
 
-  Private Function AllowSCAddEdit()
+  Private Sub AllowSCAddEdit()
     ' Display controls necessary for editing or for adding
     ' new Status Codes
 
@@ -414,9 +413,9 @@ Public Class admin
     txtForSingleFieldTable.MaxLength = 50
     txtForSingleFieldTable.ToolTip = "Enter Status Text Here"
 
-  End Function
+  End Sub
 
-  Private Function AllowPCAddEdit()
+  Private Sub AllowPCAddEdit()
     ' Display controls necessary for editing or for
     ' adding new Priority Codes
     ValForSingleFieldTable.Visible = True
@@ -428,7 +427,7 @@ Public Class admin
     txtForSingleFieldTable.MaxLength = 50
     txtForSingleFieldTable.ToolTip = "Enter Priority Code Here"
 
-  End Function
+  End Sub
 
   Private Sub InsertDepartment()
     ' Insert a new Department Name to the tblDepartments table
@@ -500,10 +499,9 @@ Public Class admin
     Dim objDept As New Components.tblDepartments()
     Dim info As New Hashtable
 
-    ' CInt(SelectedIndex.ToString) equals SelectedIndex, for example 2 to "2" to 2. The
-    ' selection made when the row was picked must still be in place when the update posts back;
-    ' with no selection SelectedIndex is -1.
-    info.Add("@Row_ID", TableListGrid.DataKeys.Item(CInt(TableListGrid.SelectedIndex.ToString)))
+    ' The selection made when the row was picked must still be in place when the update posts
+    ' back; with no selection SelectedIndex is -1.
+    info.Add("@Row_ID", TableListGrid.DataKeys.Item(TableListGrid.SelectedIndex))
     info.Add("@DeptName", txtForSingleFieldTable.Text)
 
     objDept.Update(info)
@@ -518,7 +516,7 @@ Public Class admin
     Dim objStatus As New Components.tblStatusCodes()
     Dim info As New Hashtable
 
-    info.Add("@Row_ID", TableListGrid.DataKeys.Item(CInt(TableListGrid.SelectedIndex.ToString)))
+    info.Add("@Row_ID", TableListGrid.DataKeys.Item(TableListGrid.SelectedIndex))
     info.Add("@StatusText", txtForSingleFieldTable.Text)
 
     objStatus.Update(info)
@@ -533,7 +531,7 @@ Public Class admin
     Dim objPriority As New Components.tblPriorityCodes
     Dim info As New Hashtable
 
-    info.Add("@Row_ID", TableListGrid.DataKeys.Item(CInt(TableListGrid.SelectedIndex.ToString)))
+    info.Add("@Row_ID", TableListGrid.DataKeys.Item(TableListGrid.SelectedIndex))
     info.Add("@PriorityCode", txtForSingleFieldTable.Text)
 
     objPriority.Update(info)
@@ -548,7 +546,7 @@ Public Class admin
     Dim objEmp As New Components.tblEmployees
     Dim info As New Hashtable
 
-    info.Add("@Row_ID", TableListGrid.DataKeys.Item(CInt(TableListGrid.SelectedIndex.ToString)))
+    info.Add("@Row_ID", TableListGrid.DataKeys.Item(TableListGrid.SelectedIndex))
     info.Add("@FirstName", txtFirstName.Text)
     info.Add("@LastName", txtLastName.Text)
     info.Add("@EmailAlias", txtEmailAlias.Text)
