@@ -56,7 +56,7 @@ Public Class Options
 
     Public Sub UpdateEmpPrefs()
         Dim sEmpID As String
-        Dim TasksID As String
+        Dim EmpPrefsID As String
         Dim sUpdateGramTemplate As String
         Dim sShowArchieved As String
         Dim sShowArchievedProjs As String
@@ -70,11 +70,11 @@ Public Class Options
         End Try
 
         Dim myTblEmployees As New tblEmployees
-        Dim Utill As New Utility
-        TasksID = Utill.EvalXPathExpr(myTblEmployees.GetEmpPrefs(sEmpID), "//tblEmpPreferences/@Row_ID")
+        Dim oUtil As New Utility
+        EmpPrefsID = oUtil.EvalXPathExpr(myTblEmployees.GetEmpPrefs(sEmpID), "//tblEmpPreferences/@Row_ID")
 
-        If TasksID.Length > 0 Then
-            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & TasksID & "'/></updg:before>"
+        If EmpPrefsID.Length > 0 Then
+            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & EmpPrefsID & "'/></updg:before>"
         End If
         If Request.Form("ShowArchievedTasks") = "on" Then
             sShowArchieved = "1"

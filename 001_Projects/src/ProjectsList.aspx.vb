@@ -57,13 +57,12 @@ Public Class ProjectsList
         Dim myTblEmployees As New tblEmployees
         Dim sProjectsFiltering As String
         Dim sUpdateGramTemplate As String
-        Dim TasksID As String
+        Dim EmpPrefsID As String
 
-        Dim Utill As New Utility
-        TasksID = Utill.EvalXPathExpr(myTblEmployees.GetEmpPrefs(EmpID), "//tblEmpPreferences/@Row_ID")
+        EmpPrefsID = UtilObj.EvalXPathExpr(myTblEmployees.GetEmpPrefs(EmpID), "//tblEmpPreferences/@Row_ID")
 
-        If TasksID.Length > 0 Then
-            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & TasksID & "'/></updg:before>"
+        If EmpPrefsID.Length > 0 Then
+            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & EmpPrefsID & "'/></updg:before>"
         End If
 
         sProjectsFiltering = "<ROOT xmlns:updg='urn:schemas-microsoft-com:xml-updategram'><updg:sync >" + sUpdateGramTemplate + _
@@ -211,7 +210,7 @@ Public Class ProjectsList
             SortOn = " ORDER BY  " + SortOn
         End If
 
-        Dim RetVal As Object = "<ROOT xmlns:sql='urn:schemas-microsoft-com:xml-sql'>" + _
+        Return "<ROOT xmlns:sql='urn:schemas-microsoft-com:xml-sql'>" + _
             "<sql:query>" + _
             "SELECT " + _
             "tblProjects.Row_ID, " + _
@@ -234,7 +233,6 @@ Public Class ProjectsList
             ShowCancelledProjects + _
             SortOn + _
             " FOR XML RAW </sql:query></ROOT>"
-        Return RetVal
     End Function
 
 End Class

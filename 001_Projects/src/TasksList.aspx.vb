@@ -78,14 +78,12 @@ Public Class TasksList
         Dim myTblEmployees As New tblEmployees
         Dim sTaskFiltering As String
         Dim sUpdateGramTemplate As String
-        Dim TasksID As String
+        Dim EmpPrefsID As String
 
+        EmpPrefsID = UtilObj.EvalXPathExpr(myTblEmployees.GetEmpPrefs(EmpID), "//tblEmpPreferences/@Row_ID")
 
-        Dim Utill As New Utility
-        TasksID = Utill.EvalXPathExpr(myTblEmployees.GetEmpPrefs(EmpID), "//tblEmpPreferences/@Row_ID")
-
-        If TasksID.Length > 0 Then
-            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & TasksID & "'/></updg:before>"
+        If EmpPrefsID.Length > 0 Then
+            sUpdateGramTemplate = "<updg:before><tblEmpPreferences Row_ID='" & EmpPrefsID & "'/></updg:before>"
         End If
 
         sTaskFiltering = "<ROOT xmlns:updg='urn:schemas-microsoft-com:xml-updategram'><updg:sync >" + sUpdateGramTemplate + _
@@ -219,26 +217,26 @@ Public Class TasksList
 
 
     Private Function GetTaskListTemplate(ByVal EmpPrefs As String) As String
-        Dim ShowArchievedProjects As String
-        Dim ShowCancelledProjects As String
+        Dim ShowArchievedTasks As String
+        Dim ShowCancelledTasks As String
         Dim SortOn As String
 
         With UtilObj
-            ShowArchievedProjects = .EvalXPathExpr(EmpPrefs, "/ROOT/tblEmpPreferences/@ShowArchievedTasks")
-            ShowCancelledProjects = .EvalXPathExpr(EmpPrefs, "/ROOT/tblEmpPreferences/@ShowCancelledTasks")
+            ShowArchievedTasks = .EvalXPathExpr(EmpPrefs, "/ROOT/tblEmpPreferences/@ShowArchievedTasks")
+            ShowCancelledTasks = .EvalXPathExpr(EmpPrefs, "/ROOT/tblEmpPreferences/@ShowCancelledTasks")
             SortOn = .EvalXPathExpr(EmpPrefs, "/ROOT/tblEmpPreferences/@TasksSortOn")
         End With
 
-        If (ShowArchievedProjects = "0" Or ShowArchievedProjects = "") Then
-            ShowArchievedProjects = " AND tblTasks.StatusCode != 6 "
+        If (ShowArchievedTasks = "0" Or ShowArchievedTasks = "") Then
+            ShowArchievedTasks = " AND tblTasks.StatusCode != 6 "
         Else
-            ShowArchievedProjects = " "
+            ShowArchievedTasks = " "
         End If
 
-        If (ShowCancelledProjects = "0" Or ShowCancelledProjects = "") Then
-            ShowCancelledProjects = " AND tblTasks.StatusCode != 8 "
+        If (ShowCancelledTasks = "0" Or ShowCancelledTasks = "") Then
+            ShowCancelledTasks = " AND tblTasks.StatusCode != 8 "
         Else
-            ShowCancelledProjects = " "
+            ShowCancelledTasks = " "
         End If
 
         If SortOn = "" OrElse Not System.Text.RegularExpressions.Regex.IsMatch(SortOn, "^[\w\.\s,]+$") Then
@@ -248,7 +246,7 @@ Public Class TasksList
         End If
 
 
-        Dim RetVal As Object = "<ROOT xmlns:sql='urn:schemas-microsoft-com:xml-sql'>" + _
+        Return "<ROOT xmlns:sql='urn:schemas-microsoft-com:xml-sql'>" + _
             "<sql:query>" + _
             "SELECT " + _
             "tblTasks.Row_ID, " + _
@@ -265,11 +263,10 @@ Public Class TasksList
             "FROM " + _
             "tblTasks LEFT OUTER JOIN  tblProjects ON tblTasks.ProjectID = tblProjects.Row_ID LEFT OUTER JOIN   tblStatusCodes ON tblTasks.StatusCode = tblStatusCodes.Row_ID LEFT OUTER JOIN   tblPriorityCodes ON tblTasks.PriorityCode = tblPriorityCodes.Row_ID LEFT OUTER JOIN   tblEmployees ON tblTasks.Owner = tblEmployees.Row_ID LEFT OUTER JOIN   tblDepartments ON tblTasks.DeptCode = tblDepartments.Row_ID WHERE 1 = 1  " + _
             ParamProjectIDCond + FilterProjectCond + FilterPriorityCond + FilterStatusCond + FilterDepartmentCond + FilterOwnerCond + _
-            ShowArchievedProjects + _
-            ShowCancelledProjects + _
+            ShowArchievedTasks + _
+            ShowCancelledTasks + _
             SortOn + _
             " FOR XML RAW </sql:query></ROOT>"
-        Return RetVal
     End Function
 
 End Class
