@@ -111,9 +111,7 @@ Public Class editproject
             Else
                 .Add("@Owner", Request.Form("Employees"))
             End If
-            Dim StatusCode As String = Request.Form("StatusCodes")
-
-            .Add("@StatusCode", StatusCode)
+            .Add("@StatusCode", Request.Form("StatusCodes"))
             .Add("@DeptCode", Request.Form("Departments"))
             .Add("@PriorityCode", Request.Form("PriorityCodes"))
             .Add("@CreatedBy", Request.Form("CreatedBy"))

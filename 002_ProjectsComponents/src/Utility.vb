@@ -90,8 +90,7 @@ Public Class Utility
 			' give "".
 			If XPathNodeIter.Count = 1 Then
 				XPathNodeIter.MoveNext()
-				Dim RetNodeVal As String = XPathNodeIter.Current.Value.ToString()
-				Return RetNodeVal
+				Return XPathNodeIter.Current.Value
 			Else
 				Return ""
 			End If
