@@ -1,10 +1,10 @@
 #!/usr/bin/env bash
 # Starts the program: creates the SQLite database when it is missing, runs fastcgi-mono-server4 for
-# 001_Projects/src and nginx in front of it on 127.0.0.1:$PORT (8080 by default), and stops both
+# Projects/src and nginx in front of it on 127.0.0.1:$PORT (8080 by default), and stops both
 # when it ends.
 set -e
 root=$(cd "$(dirname "$0")" && pwd)
-app=$root/001_Projects/src
+app=$root/Projects/src
 port=${PORT:-8080}
 run=$(mktemp -d)
 mkdir -p "$app/App_Data"
